@@ -1,0 +1,28 @@
+Imports System.Text
+Imports System.Text.RegularExpressions
+Public Class ClassUtil
+	Public Shared Function chkNumber(ByVal chkStr As String) As Boolean
+		If IsNumeric(chkStr) Then
+			chkNumber = True
+			Return chkNumber
+		Else
+			' Non-numeric input falls through here, so the result is the function's default
+			' False.
+			Return chkNumber
+		End If
+	End Function
+	Public Shared Function chkMail(ByVal chkStr As String) As Boolean
+		Dim pattr As System.Text.RegularExpressions.Regex
+		Dim chk As System.Text.RegularExpressions.Match
+		Dim Str As String
+		' Unanchored and case-sensitive, so any lowercase address anywhere in the text passes.
+		pattr = New Regex("[a-z|_|.|0-9|]+@[a-z|0-9]+\.[a-z][a-z]+")
+		Str = chkStr
+		chk = pattr.Match(Str)
+		If chk.Success Then
+			Return True
+		Else
+			Return False
+		End If
+	End Function
+End Class
