@@ -3,7 +3,7 @@ Imports System
 Imports System.Web
 Imports System.Web.UI.WebControls
 Imports System.Globalization
-Imports Microsoft.Data.Odbc
+Imports System.Data.Odbc
 Public Class ClassWeb
 	Public Shared DBUtil As New CDBUtil
 	Public Shared Function ListDataReader(ByVal objStrSQL As String, ByVal objCnn As OdbcConnection) As OdbcDataReader
@@ -56,7 +56,7 @@ Public Class ClassWeb
 	End Function
 	''' <summary>
 	''' Builds header, two-digit month, year as given, "/", number padded to six digits; e.g.
-	''' "R", 3, 5, "42" gives "R035/000042".
+	''' "R", 3, 5, "42" gives "R053/000042".
 	''' </summary>
 	Public Shared Function GetReceiptHeader(ByVal strHeaderType As String, ByVal intYear As Integer, ByVal intMonth As Integer, ByVal strNumber As String) As String
 		Dim strMonth As String
@@ -76,7 +76,7 @@ Public Class ClassWeb
 	Public Function getAHrefPopUp(ByVal pText As String, ByVal ValuePage As String, ByVal pWidth As Integer, ByVal pHigh As Integer) As String
 		Return "<a href='#' onClick=MM_openBrWindow('" & ValuePage & "','','scrollbars=yes,resizable=yes,width=" & pWidth & ",height=" & pHigh & "')>" & pText & "</a> "
 	End Function
-	Public Sub getAHrefAlert(ByVal pText As String, ByVal obj As Object)
+	Public Sub getAHrefAlert(ByVal pText As String, ByRef obj As Object)
 		obj = "<script>alert('" & pText & "')</script>"
 	End Sub
 	''' <summary>
