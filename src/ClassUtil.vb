@@ -15,8 +15,8 @@ Public Class ClassUtil
 		Dim pattr As System.Text.RegularExpressions.Regex
 		Dim chk As System.Text.RegularExpressions.Match
 		Dim Str As String
-		' Unanchored and case-sensitive, so any lowercase address anywhere in the text passes.
-		pattr = New Regex("[a-z|_|.|0-9|]+@[a-z|0-9]+\.[a-z][a-z]+")
+		' The whole text must be one address, in either case; the domain may hold several labels.
+		pattr = New Regex("^[a-z|_|.|0-9|]+@[a-z|.|0-9]+\.[a-z][a-z]+$", RegexOptions.IgnoreCase)
 		Str = chkStr
 		chk = pattr.Match(Str)
 		If chk.Success Then

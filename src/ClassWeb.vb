@@ -43,6 +43,7 @@ Public Class ClassWeb
 		Try
 			dtbData = ListDataMember(strSQL, oConn)
 		Catch oExcept As Exception
+			Throw
 		End Try
 		' Only the first row is read; DISTINCT collapses duplicate joins to one row.
 		lngYear = dtbData.Rows(0)("ReceiptYear")
@@ -162,8 +163,8 @@ Public Class ClassWeb
 				Str += "'" & Replace(Replace(XItem.Value, "\", "\\"), "'", "''") & "',"
 			End If
 		Next
-		' Drops the trailing comma: 'a','b', becomes ('a','b').
-		Str = Left(Str, Str.Length - 1)
+		' Drops the trailing comma: 'a','b', becomes ('a','b'); nothing selected gives ().
+		If Str <> "" Then Str = Left(Str, Str.Length - 1)
 		Return "(" & Str & ")"
 	End Function
 	Public Sub mBindListBox(ByVal pStrSQL As String, ByVal oConn As OdbcConnection, ByVal pID As String, ByVal pName As String, ByVal pListBox As ListBox)

@@ -47,6 +47,7 @@ Public Class ClassWebTests
 		pListBox.Items.Add(New ListItem("A", "a"))
 		pListBox.Items.Add(New ListItem("B", "b'x"))
 		pListBox.Items.Add(New ListItem("C", "c\"))
+		Assert.Equal("()", New ClassWeb().mSelectListBox(pListBox))
 		pListBox.Items(1).Selected = True
 		pListBox.Items(2).Selected = True
 		Assert.Equal("('b''x','c\\')", New ClassWeb().mSelectListBox(pListBox))
@@ -57,5 +58,7 @@ Public Class ClassWebTests
 		Assert.False(ClassUtil.chkNumber("12a"))
 		Assert.True(ClassUtil.chkMail("ana.b@shop.com"))
 		Assert.False(ClassUtil.chkMail("ana.b.shop.com"))
+		Assert.False(ClassUtil.chkMail("to ana.b@shop.com"))
+		Assert.True(ClassUtil.chkMail("Ana.B@Shop.co.th"))
 	End Sub
 End Class

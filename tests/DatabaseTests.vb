@@ -78,5 +78,6 @@ Public Class DatabaseTests
 			Assert.Equal("INV052026/000042", ClassWeb.GentCode("901", "3", oConn))
 			Assert.Equal("122026/000007", ClassWeb.GentCode("902", "3", oConn))
 		End Using
+		Assert.Throws(Of OdbcException)(Function() ClassWeb.GentCode("901", "3", New OdbcConnection("Driver={No Such Driver};")))
 	End Sub
 End Class
