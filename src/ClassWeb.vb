@@ -16,19 +16,16 @@ Public Class ClassWeb
 		Return DBUtil.sqlExecute(objStrSQL, objCnn, objTrans)
 	End Function
 	Public Shared Function FormatDateTime(ByVal dt As Date) As String
-		Dim cultures As CultureInfo = CultureInfo.InvariantCulture
 		' ODBC timestamp escape; InvariantCulture keeps digits and separators fixed whatever
 		' the server culture.
-		Return "{ ts '" & dt.ToString("yyyy-MM-dd HH:mm:ss", cultures) & "' }"
+		Return "{ ts '" & dt.ToString("yyyy-MM-dd HH:mm:ss", CultureInfo.InvariantCulture) & "' }"
 	End Function
 	Public Shared Function FormatDate(ByVal dt As Date) As String
-		Dim cultures As CultureInfo = CultureInfo.InvariantCulture
 		' ODBC date escape with the time dropped, so filters compare whole days.
-		Return "{ d '" & dt.ToString("yyyy-MM-dd", cultures) & "' }"
+		Return "{ d '" & dt.ToString("yyyy-MM-dd", CultureInfo.InvariantCulture) & "' }"
 	End Function
 	Public Shared Function FormatDateShow(ByVal dt As Date) As String
-		Dim cultures As CultureInfo = CultureInfo.InvariantCulture
-		Return dt.ToString("yyyy-MM-dd", cultures)
+		Return dt.ToString("yyyy-MM-dd", CultureInfo.InvariantCulture)
 	End Function
 	Public Shared Function GentCode(ByVal pTransid As String, ByVal pComID As String, ByVal oConn As OdbcConnection) As String
 		Dim strSQL As String
