@@ -59,16 +59,16 @@ Public Class ClassWeb
 	Public Shared Function GetReceiptHeader(ByVal strHeaderType As String, ByVal intYear As Integer, ByVal intMonth As Integer, ByVal strNumber As String) As String
 		Dim strMonth As String
 		Dim strReceipt As String
-		strMonth = CInt(intMonth)
+		strMonth = intMonth
 		If Len(strMonth) = 1 Then
-			strMonth = "0" & CInt(intMonth)
+			strMonth = "0" & intMonth
 		End If
 		strReceipt = strNumber
 		' Pads while length is 5 or less, so numbers end with at least six digits.
 		Do While Len(strReceipt) <= 5
 			strReceipt = "0" & strReceipt
 		Loop
-		strReceipt = strHeaderType & strMonth & CInt(intYear) & "/" & strReceipt
+		strReceipt = strHeaderType & strMonth & intYear & "/" & strReceipt
 		Return strReceipt
 	End Function
 	Public Function getAHrefPopUp(ByVal pText As String, ByVal ValuePage As String, ByVal pWidth As Integer, ByVal pHigh As Integer) As String
