@@ -14,11 +14,9 @@ Public Class ClassUtil
 	Public Shared Function chkMail(ByVal chkStr As String) As Boolean
 		Dim pattr As System.Text.RegularExpressions.Regex
 		Dim chk As System.Text.RegularExpressions.Match
-		Dim Str As String
 		' The whole text must be one address, in either case; the domain may hold several labels.
 		pattr = New Regex("^[a-z|_|.|0-9|]+@[a-z|.|0-9]+\.[a-z][a-z]+$", RegexOptions.IgnoreCase)
-		Str = chkStr
-		chk = pattr.Match(Str)
+		chk = pattr.Match(chkStr)
 		If chk.Success Then
 			Return True
 		Else
